@@ -36,7 +36,7 @@ Partial Class frmMonitorDisplay
         'fswPrinterSpooler
         '
         Me.fswPrinterSpooler.EnableRaisingEvents = True
-        Me.fswPrinterSpooler.Filter = "*.spl"
+        Me.fswPrinterSpooler.Filter = "*.SPL"
         Me.fswPrinterSpooler.SynchronizingObject = Me
         '
         'btnSnooze
