@@ -106,7 +106,7 @@ Public Class frmMonitorDisplay
     Private Sub Snooze()
         'If this file needs to be snoozed
         'start timer
-        If tbFiles.Count = 1 Then
+        If tbFiles.Count > 0 Then
             tmrTimeOut.Start()
         End If
 
@@ -152,7 +152,8 @@ Public Class frmMonitorDisplay
     End Sub
 
     Private Sub fswPrinterSpooler_Created(ByVal sender As Object, ByVal e As System.IO.FileSystemEventArgs) Handles fswPrinterSpooler.Created
-        tbFiles.Add(e.Name.ToUpper, Now)
+        'The file may already be loaded again by a reset
+        If Not tbFiles.ContainsKey(e.Name.ToUpper) Then tbFiles.Add(e.Name.ToUpper, Now)
         tmrTimeOut.Interval = intTimeCheck
         Snooze()
     End Sub
@@ -163,6 +164,8 @@ Public Class frmMonitorDisplay
 
         If tbFiles.Count = 0 Then
             tmrTimeOut.Stop()
+        Else
+            tmrTimeOut.Start()
         End If
 
         Opacity = 0

@@ -84,6 +84,19 @@ Public Class frmMonitorDisplayTests
         File.Delete(Path.Combine(m_strSpool, "00002.SPL"))
         Assert.True(WaitFor(Function() Jobs.Count = 0))
         Assert.False(m_frmMonitor.tmrTimeOut.Enabled)
+
+        'A job made, then one ended, while the alert shows: the timer goes on for the one still stuck
+        File.WriteAllText(Path.Combine(m_strSpool, "00003.SPL"), "job")
+        Assert.True(WaitFor(Function() Jobs.ContainsKey("00003.SPL")))
+        Backdate()
+        Tick()
+        File.WriteAllText(Path.Combine(m_strSpool, "00004.SPL"), "job")
+        Assert.True(WaitFor(Function() Jobs.ContainsKey("00004.SPL")))
+        Assert.True(m_frmMonitor.tmrTimeOut.Enabled)
+        Tick()
+        File.Delete(Path.Combine(m_strSpool, "00004.SPL"))
+        Assert.True(WaitFor(Function() Jobs.Count = 1))
+        Assert.True(m_frmMonitor.tmrTimeOut.Enabled)
     End Sub
 
     <Fact()> _
