@@ -24,7 +24,7 @@ Partial Class frmMonitorDisplay
     Friend WithEvents tmrTimeOut As System.Windows.Forms.Timer
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
-        Dim rm As New System.Configuration.AppSettingsReader
+        Dim configurationAppSettings As New System.Configuration.AppSettingsReader
         Me.fswPrinterSpooler = New System.IO.FileSystemWatcher
         Me.btnSnooze = New System.Windows.Forms.Button
         Me.btnReset = New System.Windows.Forms.Button
@@ -64,7 +64,7 @@ Partial Class frmMonitorDisplay
         Me.lblMessage.Name = "lblMessage"
         Me.lblMessage.Size = New System.Drawing.Size(264, 40)
         Me.lblMessage.TabIndex = 2
-        Me.lblMessage.Text = CStr(rm.GetValue("lblMessage.Text", GetType(System.String)))
+        Me.lblMessage.Text = CStr(configurationAppSettings.GetValue("lblMessage.Text", GetType(System.String)))
         '
         'tmrTimeOut
         '
