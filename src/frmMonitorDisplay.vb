@@ -80,7 +80,7 @@ Public Class frmMonitorDisplay
     End Sub
 
 
-    Private Sub frmDisplayMonitor_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmMonitorDisplay_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         SetProcessWorkingSetSize()
         DisableCloseButton(Me.Handle)
 
