@@ -9,23 +9,23 @@ Option Explicit On
 <Flags()> _
 Public Enum ShareType
     ''' <summary>
-    ''' Disk (also known as "shared folders"). 0.
+    ''' Disk (also known as "shared folders").
     ''' </summary>
     Disk = 0
     ''' <summary>
-    ''' Printers. 1.
+    ''' Printers.
     ''' </summary>
     Printer = 1
     ''' <summary>
-    ''' Device. 2.
+    ''' Device.
     ''' </summary>
     Device = 2
     ''' <summary>
-    ''' Inter-process communication (IPC). 3.
+    ''' Inter-process communication (IPC).
     ''' </summary>
     IPC = 3
     ''' <summary>
-    ''' Administrative shares. -2147483648.
+    ''' Administrative shares.
     ''' </summary>
     Special = &H80000000
 End Enum
